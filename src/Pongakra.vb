@@ -216,14 +216,14 @@ Friend Class Pongakra
 					Graphics.DRAW_Map(about, 0, 0, 0, 0, 0)
 
 				Case "fin" ' acciones cuando termina
-					' fin1 is shown when player 1 leads, fin2 when player 2 leads, and fin3 on a
+					' fin3 is shown when player 1 leads, fin2 when player 2 leads, and fin1 on a
 					' tie.
 					If (player1.score > player2.score) Then
-						Graphics.DRAW_Map(fin1, 0, 0, 0, 0, 0)
+						Graphics.DRAW_Map(fin3, 0, 0, 0, 0, 0)
 					ElseIf (player1.score < player2.score) Then
 						Graphics.DRAW_Map(fin2, 0, 0, 0, 0, 0)
 					Else
-						Graphics.DRAW_Map(fin3, 0, 0, 0, 0, 0)
+						Graphics.DRAW_Map(fin1, 0, 0, 0, 0, 0)
 					End If
 					Graphics.DRAW_Text(TextFont, "Score " & CStr(player1.score), 5, 5, 0, colour2, dx_lib32.Text_Align.Align_Left)
 					Graphics.DRAW_Text(TextFont, "Score " & CStr(player2.score), 640, 5, 0, colour2, dx_lib32.Text_Align.Align_Left)
@@ -603,7 +603,7 @@ Friend Class Pongakra
 		' still holds a visible block or a falling bonus, nothing respawns on that tick.
 		Do While respawn = False
 			respawn = True
-			i = CInt(syst.MATH_Rand(bloques.Length - 2, 0))
+			i = CInt(syst.MATH_Rand(bloques.Length - 1, 0))
 			' A slot is replaced only when both its block and its bonus are gone, so a bonus still
 			' on screen is never cut off.
 			If (Not bloques(i).visible And Not bloques(i).bonusvisible) Then
