@@ -50,8 +50,8 @@ Namespace dx_lib32
         Private form As Form
         Private buffer As Bitmap
         Private canvas As Graphics
-        Private maps As New Dictionary(Of Integer, Bitmap)
-        Private fonts As New Dictionary(Of Integer, Font)
+        ' The images and fonts loaded, by handle.
+        Private loaded As New Dictionary(Of Integer, IDisposable)
         Private nextHandle As Integer = 1
         Private frameTime As Integer
         Private clock As Stopwatch = Stopwatch.StartNew()
@@ -69,17 +69,33 @@ Namespace dx_lib32
             Return True
         End Function
 
-        Public Function MAP_Load(ByVal path As String, ByVal colorKey As Integer, ByVal loadInMemory As Boolean, ByVal mipmaps As Boolean) As Integer
-            maps(nextHandle) = New Bitmap(path.Replace("\"c, IO.Path.DirectorySeparatorChar))
+        Private Function Keep(ByVal resource As IDisposable) As Integer
+            loaded(nextHandle) = resource
             nextHandle += 1
             Return nextHandle - 1
         End Function
 
-        Public Sub MAP_Unload(ByVal map As Integer)
-            If maps.ContainsKey(map) Then
-                maps(map).Dispose()
-                maps.Remove(map)
+        ' The image or font behind a handle, or Nothing.
+        Private Function Find(ByVal handle As Integer) As IDisposable
+            Dim resource As IDisposable = Nothing
+            loaded.TryGetValue(handle, resource)
+            Return resource
+        End Function
+
+        ' 0, unknown and already freed handles are passed over.
+        Private Sub Free(ByVal handle As Integer)
+            If loaded.ContainsKey(handle) Then
+                loaded(handle).Dispose()
+                loaded.Remove(handle)
             End If
+        End Sub
+
+        Public Function MAP_Load(ByVal path As String, ByVal colorKey As Integer, ByVal loadInMemory As Boolean, ByVal mipmaps As Boolean) As Integer
+            Return Keep(New Bitmap(path.Replace("\"c, IO.Path.DirectorySeparatorChar)))
+        End Function
+
+        Public Sub MAP_Unload(ByVal map As Integer)
+            Free(map)
         End Sub
 
         Public Sub DRAW_Map(ByVal map As Integer, ByVal x As Integer, ByVal y As Integer, ByVal z As Integer, ByVal width As Integer, ByVal height As Integer)
@@ -87,8 +103,8 @@ Namespace dx_lib32
         End Sub
 
         Public Sub DRAW_MapEx(ByVal map As Integer, ByVal x As Integer, ByVal y As Integer, ByVal z As Integer, ByVal width As Integer, ByVal height As Integer, ByVal angle As Double, ByVal alpha As Blit_Alpha, ByVal color As Integer, ByVal mirror As Blit_Mirror, ByVal filter As Blit_Filter, ByVal center As Boolean)
-            Dim image As Bitmap = Nothing
-            If Not maps.TryGetValue(map, image) Then Return
+            Dim image As Bitmap = TryCast(Find(map), Bitmap)
+            If image Is Nothing Then Return
             If width = 0 Then width = image.Width
             If height = 0 Then height = image.Height
             Dim state As GraphicsState = canvas.Save()
@@ -103,22 +119,18 @@ Namespace dx_lib32
         Public Function FONT_LoadSystemFont(ByVal name As String, ByVal size As Integer, ByVal bold As Boolean, ByVal italic As Boolean, ByVal underline As Boolean, ByVal strikeout As Boolean) As Integer
             Dim style As FontStyle = If(bold, FontStyle.Bold, 0) Or If(italic, FontStyle.Italic, 0) Or _
                 If(underline, FontStyle.Underline, 0) Or If(strikeout, FontStyle.Strikeout, 0)
-            fonts(nextHandle) = New Font(name, size, style)
-            nextHandle += 1
-            Return nextHandle - 1
+            Return Keep(New Font(name, size, style))
         End Function
 
         Public Sub FONT_UnloadSystemFont(ByVal font As Integer)
-            If fonts.ContainsKey(font) Then
-                fonts(font).Dispose()
-                fonts.Remove(font)
-            End If
+            Free(font)
         End Sub
 
         Public Sub DRAW_Text(ByVal font As Integer, ByVal text As String, ByVal x As Integer, ByVal y As Integer, ByVal z As Integer, ByVal color As Integer, ByVal align As Text_Align)
-            If Not fonts.ContainsKey(font) Then Return
+            Dim textFont As Font = TryCast(Find(font), Font)
+            If textFont Is Nothing Then Return
             Using brush As New SolidBrush(System.Drawing.Color.FromArgb(color))
-                canvas.DrawString(text, fonts(font), brush, x, y)
+                canvas.DrawString(text, textFont, brush, x, y)
             End Using
         End Sub
 
@@ -136,14 +148,10 @@ Namespace dx_lib32
         End Sub
 
         Public Sub Terminate()
-            For Each image As Bitmap In maps.Values
-                image.Dispose()
+            For Each resource As IDisposable In loaded.Values
+                resource.Dispose()
             Next
-            For Each font As Font In fonts.Values
-                font.Dispose()
-            Next
-            maps.Clear()
-            fonts.Clear()
+            loaded.Clear()
             canvas.Dispose()
             buffer.Dispose()
         End Sub
