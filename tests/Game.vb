@@ -11,6 +11,7 @@ Public NotInheritable Class Game
     Private Shared ReadOnly starts As New SemaphoreSlim(0)
     Private Shared ReadOnly ends As New SemaphoreSlim(0)
     Private Shared programThread As Thread
+    Private Shared failure As Exception
     Public ReadOnly Form As Form
     Public ReadOnly Output As New IO.StringWriter
 
@@ -18,7 +19,11 @@ Public NotInheritable Class Game
         Dim main As MethodInfo = GetType(Player).Assembly.GetType("Pongakra.My.MyApplication").GetMethod("Main", Members)
         Do
             starts.Wait()
-            main.Invoke(Nothing, New Object() {New String() {}})
+            Try
+                main.Invoke(Nothing, New Object() {New String() {}})
+            Catch thrown As Exception
+                failure = thrown
+            End Try
             ends.Release()
         Loop
     End Sub
@@ -30,14 +35,16 @@ Public NotInheritable Class Game
             programThread.SetApartmentState(ApartmentState.STA)
             programThread.Start()
         End If
+        failure = Nothing
         starts.Release()
         Dim deadline As Date = Now.AddSeconds(30)
-        Do Until Form IsNot Nothing OrElse Now > deadline
+        Do Until Form IsNot Nothing OrElse failure IsNot Nothing OrElse Now > deadline
             Thread.Sleep(50)
             For Each open As Form In Application.OpenForms
                 If open.IsHandleCreated AndAlso Not open.IsDisposed Then Form = open
             Next
         Loop
+        If failure IsNot Nothing Then Throw New InvalidOperationException("the program failed", failure)
         ' Playing the theme is the last thing Load does before its render loop.
         WaitFor(Function() Output.ToString().Contains("theme.mp3"))
     End Sub
@@ -75,12 +82,13 @@ Public NotInheritable Class Game
         End Using
     End Function
 
-    ' Runs code on the form's own thread, between two frames of its render loop.
+    ' Runs code on the form's own thread, between two frames of its render loop. (Mono's Invoke
+    ' runs it on the calling thread instead.)
     Public Sub OnFormThread(ByVal action As Action)
-        Form.Invoke(action)
+        Form.EndInvoke(Form.BeginInvoke(action))
     End Sub
 
-    Public Sub Press(ByVal key As Keys, Optional ByVal holdMs As Integer = 100)
+    Public Sub Press(ByVal key As Keys, Optional ByVal holdMs As Integer = 150)
         OnFormThread(Sub() CallForm("OnKeyDown", New KeyEventArgs(key)))
         Thread.Sleep(holdMs)
         If Form.IsDisposed Then Return
