@@ -1,10 +1,12 @@
 ' The rules that the jobs rest on. Colision and Bloque reach the form's sounds and images through
 ' its default instance, so each test runs on the form's own thread of a started program.
 Public Class RuleTests
-    Private Const BallImage As String = "\ImagenesPongarka\bola.png"
-
     Private Shared Function NewPlayer(ByVal game As Game, ByVal number As Integer) As Player
         Return New Player(game.Value("Graphics"), "\ImagenesPongarka\player" & number & ".png", number)
+    End Function
+
+    Private Shared Function NewBall(ByVal game As Game, ByVal owner As Integer) As Bola
+        Return New Bola(game.Value("Graphics"), "\ImagenesPongarka\bola.png", owner)
     End Function
 
     Private Shared Function NewBlockWithBonus(ByVal game As Game, ByVal y As Integer) As Bloque
@@ -19,7 +21,7 @@ Public Class RuleTests
                 Sub()
                     Dim player1 As Player = NewPlayer(game, 1), player2 As Player = NewPlayer(game, 2)
                     For Each y As Integer In {575, -5}
-                        Dim bola As New Bola(game.Value("Graphics"), BallImage, 1)
+                        Dim bola As Bola = NewBall(game, 1)
                         bola.punto = New Point(300, y)
                         Call New Colision().CalcularColision(player1, player2, bola, New Bloque() {})
                         Assert.Equal(-2.0, bola.movy)
@@ -29,7 +31,7 @@ Public Class RuleTests
                     Dim hits As (paddle As Integer, x As Integer, y As Integer, movy As Double)() =
                         {(1, 20, 265, -1.0), (1, 20, 300, 2.0), (1, 20, 340, 5.0), (2, 758, 265, -1.0), (2, 758, 300, 2.0), (2, 758, 340, 5.0)}
                     For Each hit In hits
-                        Dim bola As New Bola(game.Value("Graphics"), BallImage, hit.paddle)
+                        Dim bola As Bola = NewBall(game, hit.paddle)
                         Dim movx As Double = game.Value("movx", bola)
                         bola.punto = New Point(hit.x, hit.y)
                         Call New Colision().CalcularColision(player1, player2, bola, New Bloque() {})
@@ -50,7 +52,7 @@ Public Class RuleTests
                         {(1, -30, New Point(300, 300), -4.0), (2, 810, New Point(500, 300), 4.0)}
                     For Each miss In misses
                         Dim player1 As Player = NewPlayer(game, 1), player2 As Player = NewPlayer(game, 2)
-                        Dim bola As New Bola(game.Value("Graphics"), BallImage, miss.owner)
+                        Dim bola As Bola = NewBall(game, miss.owner)
                         bola.cambioHorizontalEspecial(3)
                         bola.punto = New Point(miss.x, 400)
                         Call New Colision().CalcularColision(player1, player2, bola, New Bloque() {})
@@ -77,7 +79,7 @@ Public Class RuleTests
                         For last As Integer = 0 To 2
                             Dim player1 As Player = NewPlayer(game, 1), player2 As Player = NewPlayer(game, 2)
                             Dim bloque As Bloque = NewBlockWithBonus(game, 200)
-                            Dim bola As New Bola(game.Value("Graphics"), BallImage, 1)
+                            Dim bola As Bola = NewBall(game, 1)
                             bola.punto = side.ball
                             bola.last = last
                             Call New Colision().CalcularColision(player1, player2, bola, New Bloque() {bloque})
@@ -108,7 +110,7 @@ Public Class RuleTests
                         bloque.bonusvisible = True
                         bloque.cajaBonus.X = bonus.x
                         bloque.cajaBonus.Y = bonus.y
-                        Call New Colision().CalcularColision(player1, player2, New Bola(game.Value("Graphics"), BallImage, 1), New Bloque() {bloque})
+                        Call New Colision().CalcularColision(player1, player2, NewBall(game, 1), New Bloque() {bloque})
                         Assert.False(bloque.bonusvisible)
                         Assert.Equal(bonus.score1, player1.score)
                         Assert.Equal(bonus.score2, player2.score)
