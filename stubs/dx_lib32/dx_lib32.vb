@@ -184,12 +184,14 @@ Namespace dx_lib32
         End Function
 
         Private Sub OnKeyDown(ByVal sender As Object, ByVal e As KeyEventArgs)
-            If held.Add(ScanCode(e.KeyCode)) Then hits.Add(ScanCode(e.KeyCode))
+            Dim code As Integer = ScanCode(e.KeyCode)
+            If held.Add(code) Then hits.Add(code)
         End Sub
 
         Private Sub OnKeyUp(ByVal sender As Object, ByVal e As KeyEventArgs)
-            held.Remove(ScanCode(e.KeyCode))
-            hits.Remove(ScanCode(e.KeyCode))
+            Dim code As Integer = ScanCode(e.KeyCode)
+            held.Remove(code)
+            hits.Remove(code)
         End Sub
 
         ' The number of keys held down.
