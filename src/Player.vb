@@ -57,7 +57,7 @@ Public Class Player
 
         ' 490 plus the 100-pixel height puts the paddle's bottom on the floor line at 590.
         If Me.punto.Y < 10 Then
-            If Me.accel > 0 Then
+            If Me.accel < 0 Then
                 Me.accel = 0
                 Me.punto.Y = 10
             End If

@@ -149,11 +149,6 @@ Public Class RuleTests
                         player.irArriba()
                     Next
                     player.actualizar()
-                    Assert.Equal(5, player.punto.Y)
-                    For i As Integer = 1 To 10
-                        player.irAbajo()
-                    Next
-                    player.actualizar()
                     Assert.Equal(10, player.punto.Y)
                     Assert.Equal(0.0, game.Value("accel", player))
                 End Sub)
