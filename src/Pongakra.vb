@@ -565,6 +565,7 @@ Friend Class Pongakra
 		Graphics.FONT_UnloadSystemFont(TextFont)
 		Graphics.FONT_UnloadSystemFont(TextFont1)
 		Graphics.FONT_UnloadSystemFont(TextFont2)
+		Graphics.FONT_UnloadSystemFont(TextFont3)
 		Graphics.MAP_Unload(player1.playerIMG)
 		player1 = Nothing
 		Graphics.MAP_Unload(player2.playerIMG)
