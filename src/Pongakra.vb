@@ -528,16 +528,15 @@ Friend Class Pongakra
 		For i = 0 To bloques.Length - 1
 			x = Random.Next(1, 4)
 			If (i < 6) Then
-				' TIEMPO_JUEGO (100) serves here as the spacing within each group of six, so
-				' changing the match length also moves the blocks. Block 14, for example, gets 400
-				' and (14 - 12) * 100 = 200.
-				bloques(i) = New Bloque(Graphics, "\ImagenesPongarka\bloque" & x & ".png", 360, i * TIEMPO_JUEGO)
+				' The six blocks of a group stand 100 px apart. Block 14, for example, gets 400 and
+				' (14 - 12) * 100 = 200.
+				bloques(i) = New Bloque(Graphics, "\ImagenesPongarka\bloque" & x & ".png", 360, i * 100)
 			ElseIf (i >= 6 And i < 12) Then
-				bloques(i) = New Bloque(Graphics, "\ImagenesPongarka\bloque" & x & ".png", 380, (i - 6) * TIEMPO_JUEGO)
+				bloques(i) = New Bloque(Graphics, "\ImagenesPongarka\bloque" & x & ".png", 380, (i - 6) * 100)
 			ElseIf (i >= 12 And i < 18) Then
-				bloques(i) = New Bloque(Graphics, "\ImagenesPongarka\bloque" & x & ".png", 400, (i - 12) * TIEMPO_JUEGO)
+				bloques(i) = New Bloque(Graphics, "\ImagenesPongarka\bloque" & x & ".png", 400, (i - 12) * 100)
 			Else
-				bloques(i) = New Bloque(Graphics, "\ImagenesPongarka\bloque" & x & ".png", 420, (i - 18) * TIEMPO_JUEGO)
+				bloques(i) = New Bloque(Graphics, "\ImagenesPongarka\bloque" & x & ".png", 420, (i - 18) * 100)
 			End If
 			If (x = 1) Then
 				bloques(i).crearBonus(Graphics, "\ImagenesPongarka\bonusV.png")
@@ -611,13 +610,13 @@ Friend Class Pongakra
 				' Respawned blocks use only images 1 and 2. Image 1 again carries a bonus.
 				x = CInt(syst.MATH_Rand(2, 1))
 				If (i < 6) Then
-					bloques(i) = New Bloque(Graphics, "\ImagenesPongarka\bloque" & x & ".png", 360, i * TIEMPO_JUEGO)
+					bloques(i) = New Bloque(Graphics, "\ImagenesPongarka\bloque" & x & ".png", 360, i * 100)
 				ElseIf (i >= 6 And i < 12) Then
-					bloques(i) = New Bloque(Graphics, "\ImagenesPongarka\bloque" & x & ".png", 380, (i - 6) * TIEMPO_JUEGO)
+					bloques(i) = New Bloque(Graphics, "\ImagenesPongarka\bloque" & x & ".png", 380, (i - 6) * 100)
 				ElseIf (i >= 12 And i < 18) Then
-					bloques(i) = New Bloque(Graphics, "\ImagenesPongarka\bloque" & x & ".png", 400, (i - 12) * TIEMPO_JUEGO)
+					bloques(i) = New Bloque(Graphics, "\ImagenesPongarka\bloque" & x & ".png", 400, (i - 12) * 100)
 				Else
-					bloques(i) = New Bloque(Graphics, "\ImagenesPongarka\bloque" & x & ".png", 420, (i - 18) * TIEMPO_JUEGO)
+					bloques(i) = New Bloque(Graphics, "\ImagenesPongarka\bloque" & x & ".png", 420, (i - 18) * 100)
 				End If
 				If (x = 1) Then
 					bloques(i).crearBonus(Graphics, "\ImagenesPongarka\bonusV.png")
