@@ -1,7 +1,7 @@
 <Assembly: CollectionBehavior(DisableTestParallelization:=True)>
 
-' One test for each job of the game, played through the keys on the running program.
-Public Class JobTests
+' One test for each part of the game, played through the keys on the running program.
+Public Class PlayTests
     Private Const MenuColour As Integer = &H1F3F8F, CursorColour As Integer = &HFFD700, AboutColour As Integer = &H6F2F8F
     Private Const TieColour As Integer = &H7F7F7F, Player2WinsColour As Integer = &H8F1F1F, Player1WinsColour As Integer = &H1F7F1F
 

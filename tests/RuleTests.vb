@@ -1,4 +1,4 @@
-' The rules that the jobs rest on. Colision and Bloque reach the form's sounds and images through
+' The rules that play rests on. Colision and Bloque reach the form's sounds and images through
 ' its default instance, so each test runs on the form's own thread of a started program.
 Public Class RuleTests
     Private Shared Function NewPlayer(ByVal game As Game, ByVal number As Integer) As Player
